@@ -98,7 +98,7 @@ Public Class Form1
     '####################################################################
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
        
-        ' Saves the menu state, the current window location and cs on every close.
+        ' Saves the menu state and the current window location on every close.
         WriteOptionFile()
         If MakeFile then
             WriteFile()       ' save variables in file
@@ -277,7 +277,7 @@ Public Class Form1
         el.SetAttribute("Wert", CBMin.Checked.ToString)
 
         el = AppendElement(Root, "MBSAnimation")
-        el.SetAttribute("Wert", cs.ToString)
+        el.SetAttribute("Wert", CBAnim.CheckState.ToString)
 
 
         ' Save overwrites any existing option file.
@@ -397,7 +397,7 @@ Public Class Form1
        
         Anzahl = CInt(NUDAnzahl.Value)
 
-        StartPos = get_Object_Position_Get_Set(MakeCopy.NameSetz)
+        StartPos = Object_Position_Get_Set(MakeCopy.NameSetz)
         rmax = NUDKreis.Value
 
         Dim Zufallsgenerator As New Random()
@@ -496,7 +496,7 @@ Public Class Form1
             ' The clone takes the current NameCopy, and its name goes into LastList. Bneu and
             ' BLoesch work only through this list.
             Object_Clone(MakeCopy.NameSetz, MakeCopy.NameCopy)   ' Ausgangsobjekt Klonen auf Namen und Nr vom Nummernkreis
-            set_Object_Position_Get_Set(MakeCopy.NameCopy, EndPos) ' Das geklonte Objekt verschieben
+            Object_Position_Get_Set(MakeCopy.NameCopy) = EndPos ' Das geklonte Objekt verschieben
             LastList.Add(MakeCopy.NameCopy)                      ' letzten Namen von Nummernkreis in eine Liste ablegen
 
 
@@ -512,14 +512,14 @@ Public Class Form1
         ' keeps this count no larger than the number of copies.
         If 0 < NUDAnzScale.Value Then
             Dim Groesse As Single
-            Groesse = get_Object_Scale_Get_Set(LastList(0))
+            Groesse = Object_Scale_Get_Set(LastList(0))
 
             ' zufällig zwischen min und max Skalierungsfaktor der Originalgröße skalieren
             For i As Integer = 0 To NUDAnzScale.Value - 1
                 ' Random.Next excludes its upper bound, so with min 20 and max 100 the factor runs
                 ' from 0.20 to 0.99 of the first copy's scale, and 100 itself is never drawn. If
                 ' min equals max, every scaled copy gets exactly that factor.
-                set_Object_Scale_Get_Set(LastList(i), CType(Zufallsgenerator.next(NUDScaleFactor.Value, NUDScaleMax.Value) / 100 * Groesse, Single))
+                Object_Scale_Get_Set(LastList(i)) = CType(Zufallsgenerator.next(NUDScaleFactor.Value, NUDScaleMax.Value) / 100 * Groesse, Single)
             Next
         End If
 
@@ -536,7 +536,7 @@ Public Class Form1
         'Objekte wieder neuverteilen
         If Not Object_Once(MakeCopy.NameSetz, True, "Fehler Objekt") Then Exit Sub
 
-        StartPos = get_Object_Position_Get_Set(MakeCopy.NameSetz)
+        StartPos = Object_Position_Get_Set(MakeCopy.NameSetz)
         rmax = NUDKreis.Value
 
         Dim Zufallsgenerator As New Random()
@@ -622,7 +622,7 @@ Public Class Form1
             End If
 
             ' Copies are moved in LastList order, the i-th copy taking the i-th radius and angle.
-            set_Object_Position_Get_Set(LastList(i), EndPos)            ' Das geklonte Objekt verschieben
+            Object_Position_Get_Set(LastList(i)) = EndPos            ' Das geklonte Objekt verschieben
 
         Next
 
