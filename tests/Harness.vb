@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Reflection
-Imports MbsStandIn
+Imports StudioStandIn
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

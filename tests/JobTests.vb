@@ -9,11 +9,11 @@ Public Class JobTests
 
     Private Shared ReadOnly Baum As String() = {"Baum;1;100;50;10;2;1", "Bodenplatte;2;0;0;0;1;0", "Baum#0003;1;0;0;0;1;0"}
 
-    Private Function Copies() As List(Of MbsStandIn.SceneObject)
+    Private Function Copies() As List(Of StudioStandIn.SceneObject)
         Return Server.Objects.Where(Function(o) o.Name.StartsWith("Baum#") AndAlso o.Name <> "Baum#0003").ToList()
     End Function
 
-    Private Sub AssertWithinRadius(copy As MbsStandIn.SceneObject, z As Single)
+    Private Sub AssertWithinRadius(copy As StudioStandIn.SceneObject, z As Single)
         Assert.InRange(Math.Sqrt((copy.X - 100) ^ 2 + (copy.Y - 50) ^ 2), 0, 200.001)
         Assert.Equal(z, copy.Z)
     End Sub
