@@ -24,13 +24,13 @@ Public Class StandIn
     ''' <summary>
     ''' Each line of the scene file: name;type;x;y;z;scale;selected (1 or 0).
     ''' </summary>
-    Public Sub New(sceneFile As String, Optional port As Integer = 31285)
+    Public Sub New(sceneFile As String)
         For Each line In File.ReadAllLines(sceneFile).Where(Function(l) l.Trim <> "")
             Dim f = line.Split(";"c)
             Objects.Add(New SceneObject With {.Name = f(0), .Typ = CInt(f(1)), .X = Num(f(2)), .Y = Num(f(3)), .Z = Num(f(4)), .Scale = Num(f(5))})
             If f(6) = "1" Then Selected.Add(f(0))
         Next
-        Listener = New TcpListener(IPAddress.Loopback, port)
+        Listener = New TcpListener(IPAddress.Loopback, 31285)
         Listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
     End Sub
 
@@ -139,7 +139,7 @@ Public Class StandIn
         Return "1"
     End Function
 
-    Private Function Find(name As String) As SceneObject
+    Public Function Find(name As String) As SceneObject
         Return Objects.FirstOrDefault(Function(x) x.Name = name)
     End Function
 

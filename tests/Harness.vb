@@ -39,10 +39,6 @@ Public MustInherit Class Harness
         Return Form
     End Function
 
-    Protected Function Scene(name As String) As SceneObject
-        Return Server.Objects.FirstOrDefault(Function(o) o.Name = name)
-    End Function
-
     Private Sub CloseDialogs(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.OfType(Of Form).ToList()
             If TypeOf f Is FHelp Then

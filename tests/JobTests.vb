@@ -161,7 +161,7 @@ Public Class JobTests
         Form.BStart.PerformClick()
         Form.BLoesch.PerformClick()
         Assert.Empty(Copies())
-        Assert.NotNull(Scene("Baum#0003"))
+        Assert.NotNull(Server.Find("Baum#0003"))
         Assert.False(Form.Bneu.Enabled)
         Assert.False(Form.BLoesch.Enabled)
         Form.BStart.PerformClick()
