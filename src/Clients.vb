@@ -75,15 +75,17 @@ Module Clients
             End If
         Catch ex As Exception
             CE_Error = ex
+            C_Client.Close()
             Return False
         End Try
+        ' Set only after both connections are open, so a failed Connect leaves sends refused, and
+        ' before the event thread starts, since it runs only while this is False.
+        Clients_End = False
         If AlsoEvents Then
             EventThread = New Threading.Thread(AddressOf GetEvent)
             EventThread.IsBackground = True
             EventThread.Start()
         End If
-        ' Set only after both connections are open, so a failed Connect leaves sends refused.
-        Clients_End = False
         Return True
     End Function
 
@@ -122,6 +124,8 @@ Module Clients
                 EText = E_Read.ReadLine()
                 If IsNothing(EText) = False Then
                     EventDelegat.Invoke(EText)
+                Else
+                    Exit While
                 End If
             End While
         Catch ex As Exception
@@ -146,7 +150,7 @@ Module Clients
             Return ResultCode = "1"
         End If
         If Command = "10" Or Command = "11" Or Group = True _
-        Or Command = "Beginn" Or Command = "End" Then
+        Or Command = "Begin" Or Command = "End" Then
             ResultCode = "0"
             C_Parameter = New String() {"Gruppenkommandos verwenden!"}.ToList
             ReadString = "Bei der Verwendung von Kommandogruppen" & vbCrLf & vbCrLf
@@ -162,6 +166,7 @@ Module Clients
             ReadString = C_Read.ReadLine()
             C_Parameter = ReadString.Split(Ax).ToList
             ReadString = C_Parameter.Item(0)
+            ResultCode = ReadString
             ResultLength = C_Parameter.Count
             ' A one-field reply keeps that field in C_Parameter.
             If ResultLength > 1 Then C_Parameter.RemoveAt(0)
@@ -230,8 +235,9 @@ Module Clients
                     ResultCode = "0"
                 End If
                 If CGOne.C_Parameter.Count > 1 Then CGOne.C_Parameter.RemoveAt(0)
-                ' The field after the code is taken as the number of further reply lines.
-                Answers = CGOne.C_Parameter.Item(0)
+                ' The field after the code is taken as the number of further reply lines; an error
+                ' text there means that none follow.
+                If Not Integer.TryParse(CGOne.C_Parameter.Item(0), Answers) Then Answers = -1
                 ' CGOne is a structure, so Add stores a copy; each line gets a new list, so
                 ' earlier entries keep their fields.
                 CGAall.Add(CGOne)

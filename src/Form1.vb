@@ -266,12 +266,14 @@ Public Class Form1
         el.SetAttribute("Wert", CBPos.Checked.ToString)
 
         ' PosX and PosY are children of FensterpositionMerken, matching the paths read at 670 and
-        ' 672.
+        ' 672. A minimised window is saved at the position it is restored to.
+        Dim Pos As Point = Me.Location
+        If Me.WindowState = FormWindowState.Minimized Then Pos = Me.RestoreBounds.Location
         Kinder = AppendElement(el, "PosX")
-        Kinder.SetAttribute("Wert", Me.Location.X.ToString())
+        Kinder.SetAttribute("Wert", Pos.X.ToString())
 
         Kinder = AppendElement(el, "PosY")
-        Kinder.SetAttribute("Wert", Me.Location.Y.ToString())
+        Kinder.SetAttribute("Wert", Pos.Y.ToString())
 
         el = AppendElement(Root, "MinimiertStarten")
         el.SetAttribute("Wert", CBMin.Checked.ToString)

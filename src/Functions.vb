@@ -625,7 +625,7 @@ Module Functions
         ' by index.
         For Each name In CountdownList
 
-            result = Clients.Send_Command("71;s")
+            result = Clients.Send_Command(String.Join(";", "71", name))
             If result Then
                 a = " Rest=" + Clients.C_Parameter(0) + "s von " + Clients.C_Parameter(1) + "s"
                 If Clients.C_Parameter(2) = "1" Then a = a + " Autostart"
@@ -1461,7 +1461,9 @@ Module Functions
         result = Clients.Send_Command(String.Join(";", "260", camera, width, hight, compress))
 
         If result Then
-            System.Windows.Forms.Clipboard.SetImage(Base64ToImage(Clients.C_Parameter(0)))
+            Using img = Base64ToImage(Clients.C_Parameter(0))
+                System.Windows.Forms.Clipboard.SetImage(img)
+            End Using
         End If
 
     End Sub
@@ -1473,7 +1475,9 @@ Module Functions
         result = Clients.Send_Command(String.Join(";", "260", camera, width, hight, compress))
         If result Then
             ' The file is always written as JPEG, whatever extension Name has.
-            Base64ToImage(Clients.C_Parameter(0)).Save(Name, System.Drawing.Imaging.ImageFormat.Jpeg)
+            Using img = Base64ToImage(Clients.C_Parameter(0))
+                img.Save(Name, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
         End If
 
     End Sub
@@ -2535,11 +2539,11 @@ Module Functions
             'Prüfe wie viele Objekte vorhanden sind für Kopie
             If g.Contains(MakeCopy.NameCopyStart) Then 'Object-Name start des vorderen textes muß übereinstimmen
                 ' The number is taken after the last Sign. "Lok#A#0007" yields 7. A non-numeric
-                ' suffix makes CInt throw an InvalidCastException.
+                ' suffix, as in "Lok#A", is passed over.
                 i = g.LastIndexOf(Sign) 'sucht die Laufposition des letzten Vorkommens
                 If i <> -1 Then 'wert gefunden
                     k = g.Substring(i + 1, g.Length - i - 1)
-                    If k <> "" Then
+                    If k <> "" AndAlso IsNumeric(k) Then
                         If CInt(k) > MakeCopy.NrCopy Then MakeCopy.NrCopy = CInt(k) 'Maximale Kopienummer 
                     End If
                 End If
@@ -2581,7 +2585,7 @@ Module Functions
                     i = g.LastIndexOf(Sign) 'sucht die Laufposition des letzten Vorkommens
                     If i <> -1 Then 'wert gefunden
                         k = g.Substring(i + 1, g.Length - i - 1)
-                        If k <> "" Then
+                        If k <> "" AndAlso IsNumeric(k) Then
                             If CInt(k) > MakeCopy.NrGroup Then MakeCopy.NrGroup = CInt(k) 'Maximale Kopienummer 
                         End If
                     End If
@@ -2653,7 +2657,7 @@ Module Functions
         If z = 1 Then
             Return True
         Else
-            If message Then MessageBox.Show("Objekt mit Namen """ & name & """ ist mehrfach vorhanden", caption,
+            If message Then MessageBox.Show("Objekt mit Namen """ & name & """ ist " & If(z = 0, "nicht", "mehrfach") & " vorhanden", caption,
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Reflection
 Imports StudioStandIn
 
@@ -13,6 +15,7 @@ Public MustInherit Class Harness
     Implements IDisposable
 
     Protected Server As StandIn
+    Private Peer As TcpListener
     Protected Form As Form1
     Protected ReadOnly Dialogs As New List(Of String)
     Private ReadOnly Closer As New Timer With {.Interval = 100}
@@ -31,6 +34,28 @@ Public MustInherit Class Harness
         Server = New StandIn("scene.txt")
         Server.Start()
     End Sub
+
+    ''' <summary>
+    ''' In place of the stand-in: a peer on the command port that notes each line and writes the
+    ''' reply that answer gives for it, none for Nothing.
+    ''' </summary>
+    Protected Function StartPeer(answer As Func(Of String, String)) As List(Of String)
+        Dim heard As New List(Of String)
+        Peer = New TcpListener(IPAddress.Loopback, 31285)
+        Peer.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
+        Peer.Start()
+        Task.Run(Sub()
+                     Using c = Peer.AcceptTcpClient(), r As New StreamReader(c.GetStream()), w As New StreamWriter(c.GetStream())
+                         Dim line = r.ReadLine()
+                         While line IsNot Nothing
+                             heard.Add(line)
+                             If answer(line) IsNot Nothing Then w.WriteLine(answer(line)) : w.Flush()
+                             line = r.ReadLine()
+                         End While
+                     End Using
+                 End Sub)
+        Return heard
+    End Function
 
     Protected Function Open() As Form1
         If Form IsNot Nothing Then Form.Close()
@@ -55,6 +80,7 @@ Public MustInherit Class Harness
         Closer.Dispose()
         If Form IsNot Nothing Then Form.Close()
         If Server IsNot Nothing Then Server.Stop()
+        If Peer IsNot Nothing Then Peer.Stop()
     End Sub
 
 End Class
