@@ -49,7 +49,8 @@ Public MustInherit Class Harness
                          Dim line = r.ReadLine()
                          While line IsNot Nothing
                              heard.Add(line)
-                             If answer(line) IsNot Nothing Then w.WriteLine(answer(line)) : w.Flush()
+                             Dim reply = answer(line)
+                             If reply IsNot Nothing Then w.WriteLine(reply) : w.Flush()
                              line = r.ReadLine()
                          End While
                      End Using
