@@ -1,10 +1,7 @@
-Imports MBS_Plugin
 Imports System.Xml
 Imports System.IO
 Imports System.Threading
 Imports System.Globalization
-Imports MBS_Plugin.Clients
-Imports MBS_Plugin.Functions
 
 Public Class Form1
 
@@ -14,10 +11,7 @@ Public Class Form1
     ' Daten eingeben, Zufallswerte erzeugen, Setzung durchführen  
     '####################################################################
 
-    Private writer As StreamWriter
-    Private reader As StreamReader
     Private cs As CheckState
-    Private r As Single
     Private rmax As Single
     Private dx As Single
     Private dy As Single
@@ -108,7 +102,7 @@ Public Class Form1
     '####################################################################
     ' Die Event Routine wird von MBS gestartet sobald in MBS ein Event
     ' stattfindet (gesendet) wird.
-    ' MBS_Plugin.Clients.EventDelegat = new MBSEDelegate (AddressOf MBSEvent)
+    ' Clients.EventDelegat = new MBSEDelegate (AddressOf MBSEvent)
     ' Routine wird vom Clients Moduls bereitgestellt, sendet einen Text im
     ' String Format weiter an die Routine SetEventMain wo die Auswertung
     ' stattfinden muss.
@@ -240,7 +234,7 @@ Public Class Form1
         Return eltemp
     End Function
     Private Sub WriteOptionFile()
-        Dim Root, el, El1, Kinder As XmlElement
+        Dim Root, el, Kinder As XmlElement
         Dim Comment1 As XmlComment
         Dim declaration As XmlDeclaration
 
