@@ -73,7 +73,7 @@ Public Class Form1
                 ReadFile()
             End If
         End If
-        ' cs must be taken after ReadOptionFile and before the connect at 447, because
+        ' cs must be taken after ReadOptionFile and before the connect below, because
         ' MSIConnect_Click decides the animation state from cs.
         cs = CBAnim.CheckState
         MSIDisconnect.Enabled = False
@@ -259,8 +259,8 @@ Public Class Form1
         el = AppendElement(Root, "FensterpositionMerken")
         el.SetAttribute("Wert", CBPos.Checked.ToString)
 
-        ' PosX and PosY are children of FensterpositionMerken, matching the paths read at 670 and
-        ' 672. A minimised window is saved at the position it is restored to.
+        ' PosX and PosY are children of FensterpositionMerken, matching the paths read in
+        ' ReadOptionFile. A minimised window is saved at the position it is restored to.
         Dim Pos As Point = Me.Location
         If Me.WindowState = FormWindowState.Minimized Then Pos = Me.RestoreBounds.Location
         Kinder = AppendElement(el, "PosX")
@@ -340,8 +340,8 @@ Public Class Form1
 
             xNode = doc.SelectSingleNode(RootName + "/MBSAnimation")
 
-            ' These strings are what CheckState.ToString writes at 630; any other value falls back
-            ' to Indeterminate.
+            ' These strings are what CheckState.ToString writes in WriteOptionFile; any other value
+            ' falls back to Indeterminate.
             If xNode.Attributes(0).Value = "Checked" Then
                 CBAnim.CheckState = CheckState.Checked
                 CBAnim.Text = "MBS Animation: Ein"
@@ -690,8 +690,8 @@ Public Class Form1
     End Sub
 
     Private Sub NUDAnzahl_ValueChanged(sender As Object, e As EventArgs) Handles NUDAnzahl.ValueChanged, NUDAnzScale.ValueChanged
-        ' Keeps the number to scale no larger than the number of copies, so LastList(i) at 837
-        ' stays in range.
+        ' Keeps the number to scale no larger than the number of copies, so LastList(i) in
+        ' Start_Click stays in range.
         If NUDAnzScale.Value > NUDAnzahl.Value Then NUDAnzScale.Value = NUDAnzahl.Value
     End Sub
 
