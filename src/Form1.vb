@@ -439,8 +439,8 @@ Public Class Form1
             dy = CType(radiusListe(i) * Math.Cos(winkelListe(i)), Single)
 
             ' realer Wert!
-            EndPos.x = CType(StartPos.x + dx, Single)
-            EndPos.y = CType(StartPos.y + dy, Single)
+            EndPos.x = StartPos.x + dx
+            EndPos.y = StartPos.y + dy
             EndPos.z = StartPos.z
 
 
@@ -575,8 +575,8 @@ Public Class Form1
             dy = CType(radiusListe(i) * Math.Cos(winkelListe(i)), Single)
 
             ' realer Wert!
-            EndPos.x = CType(StartPos.x + dx, Single)
-            EndPos.y = CType(StartPos.y + dy, Single)
+            EndPos.x = StartPos.x + dx
+            EndPos.y = StartPos.y + dy
             EndPos.z = StartPos.z
 
 

@@ -851,11 +851,11 @@ Module Functions
 
         If Clients.Group Then 'Modus Command Muster
 
-            Clients.Send_CommandGroup(String.Join(";", "130"))
+            Clients.Send_CommandGroup("130")
 
         Else 'Modus Einzelkommando
 
-            result = Clients.Send_Command(String.Join(";", "130"))
+            result = Clients.Send_Command("130")
             If result And Clients.ResultLength > 1 Then
                 ObjectList = Clients.C_Parameter
             Else
