@@ -117,7 +117,6 @@ Module Clients
     ''' </summary>
     Public Sub GetEvent()
         Dim EText As String
-        Dim lpHandle As IntPtr = Form1.Handle
 
         Try
             While Clients_End = False
